@@ -591,6 +591,7 @@ Public Class mFrmMT1080
         frm変更.gblnRead_only = False
         frm変更.ShowDialog()
         If frm変更.gblnSetFlag Then
+          Call subXml_画面定義_Read()
           Call sub画面初期化()
         End If
         frm変更 = Nothing
