@@ -72,6 +72,7 @@ Public Module Harness
   End Sub
 
   Private Sub Ticker_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Ticker.Tick
+    Seen.RemoveWhere(Function(f) Not f.Visible)
     Dim frm As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso Not Seen.Contains(f))
     If frm Is Nothing Then
       Exit Sub
