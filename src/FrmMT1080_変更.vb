@@ -82,7 +82,8 @@ Public Class FrmMT1080_変更
 
   ' Puts the rows back into mXml画面定義; False, with a message, when a part 2 to 7 is not a whole number.
   Private Function FncXml_Set() As Boolean
-    Dim objXml As Object = mXml画面定義
+    ' A ValueType, not an Object: Visual Basic hands an Object that holds a structure on as a copy.
+    Dim objXml As ValueType = mXml画面定義
     Dim intDummy As Integer
     mdgvItem.EndEdit()
     For intRow As Integer = 0 To mfldItem.Length - 1
@@ -96,7 +97,7 @@ Public Class FrmMT1080_変更
       Next
       mfldItem(intRow).SetValue(objXml, Join(strPart, ","))
     Next
-    mXml画面定義 = objXml
+    mXml画面定義 = CType(objXml, mFrmMT1080.XmlData)
     Return True
   End Function
 
