@@ -10,12 +10,13 @@ Public Module Harness
   Public ReadOnly SettingsFile As String = Path.Combine(Dir, "INI", "初期設定.xml")
   Public Const Connection As String = "Host=localhost;Database=mt1080_test;Username=mt1080;Password=mt1080"
   ' Company 1 has stores 1 and 2, staff 1 (no password) and 2 (password 1234), free item 1 of
-  ' main code 91 and customer 100 with card 9100; company 2 has store 9.
+  ' main code 91 and customer 100 with card 9100, once sent; company 2 has store 9.
   Public Const Fixture As String = "TRUNCATE tenpo, bumon, tanto, sname, kmf, kmf_send;" &
     "INSERT INTO tenpo VALUES (1, 1, '本店'), (1, 2, '支店'), (2, 9, '他社');" &
     "INSERT INTO tanto VALUES (1, 1, '山田太郎', 0, 1), (1, 2, '佐藤花子', 1234, 2);" &
     "INSERT INTO sname VALUES (1, 91, 1, '自由');" &
-    "INSERT INTO kmf (kaisya, cd, ccd, nm, kana) VALUES (1, 100, 9100, '既存顧客', 'キゾン');"
+    "INSERT INTO kmf (kaisya, cd, ccd, nm, kana) VALUES (1, 100, 9100, '既存顧客', 'キゾン');" &
+    "INSERT INTO kmf_send SELECT * FROM kmf;"
 
   ''' <summary>The texts of the message boxes that the timer closed.</summary>
   Public ReadOnly Messages As New List(Of String)

@@ -71,7 +71,7 @@ Public Class ImportTests
     Assert.Equal({"実行処理を終了しました。"}, Messages)
     Assert.Equal("新しい客", Scalar("SELECT nm FROM kmf WHERE kaisya = 1 AND ccd = 9200 AND cd = 200 AND tnmtno = 1 AND pgmid = 'MT1080'"))
     Assert.Equal("更新顧客/キゾン/2", Scalar("SELECT nm || '/' || kana || '/' || marr FROM kmf WHERE kaisya = 1 AND ccd = 9100"))
-    Assert.Equal("100,200", Scalar("SELECT string_agg(cd::text, ',' ORDER BY cd) FROM kmf_send"))
+    Assert.Equal("100更新顧客,200新しい客", Scalar("SELECT string_agg(cd || nm, ',' ORDER BY cd) FROM kmf_send"))
     Assert.Equal(2, gintTouroku_Co)
     frm.Close()
   End Sub
