@@ -132,13 +132,8 @@ Public Class clsCommDB
   ''' cancelled, 2 the file is missing.
   ''' </summary>
   Public Sub pfcCSV_READ_Main()
-    Using dlg As New OpenFileDialog
-      dlg.Title = mstrCSV_Read_Title
-      dlg.InitialDirectory = mstrCSV_Read_Path
-      dlg.FileName = mstrCSV_Raed_Name
-      dlg.Filter = "CSVファイル(*.csv)|*.CSV|すべてのファイル(*.*)|*.*"
-      dlg.CheckFileExists = False
-      If dlg.ShowDialog() <> DialogResult.OK Then
+    Using dlg As New OpenFileDialog With {.CheckFileExists = False}
+      If Not FncFileDialog(dlg, mstrCSV_Read_Title, mstrCSV_Read_Path, mstrCSV_Raed_Name, "CSVファイル(*.csv)|*.CSV|すべてのファイル(*.*)|*.*") Then
         mintCSV_Read_Status = 1
       ElseIf File.Exists(dlg.FileName) Then
         mstrCSV_Read_File_Name = dlg.FileName
@@ -155,13 +150,8 @@ Public Class clsCommDB
   ''' end in mstrCSV_Write_Filter_Chk.
   ''' </summary>
   Public Sub pfcCSV_Write_Main()
-    Using dlg As New SaveFileDialog
-      dlg.Title = mstrCSV_Write_Title
-      dlg.InitialDirectory = mstrCSV_Write_Path
-      dlg.FileName = mstrCSV_Write_Name
-      dlg.Filter = mstrCSV_Write_Filter
-      dlg.AddExtension = False
-      If dlg.ShowDialog() <> DialogResult.OK Then
+    Using dlg As New SaveFileDialog With {.AddExtension = False}
+      If Not FncFileDialog(dlg, mstrCSV_Write_Title, mstrCSV_Write_Path, mstrCSV_Write_Name, mstrCSV_Write_Filter) Then
         mintCSV_Write_Status = 1
       ElseIf dlg.FileName.ToUpper.EndsWith(mstrCSV_Write_Filter_Chk.ToUpper) Then
         mstrCSV_Write_File_Name = dlg.FileName
@@ -172,6 +162,16 @@ Public Class clsCommDB
       End If
     End Using
   End Sub
+
+  ' Shows the file dialog in the folder, proposing the name; False when it was cancelled.
+  Private Shared Function FncFileDialog(ByVal dlg As FileDialog, ByVal strTitle As String, ByVal strPath As String,
+                                        ByVal strName As String, ByVal strFilter As String) As Boolean
+    dlg.Title = strTitle
+    dlg.InitialDirectory = strPath
+    dlg.FileName = strName
+    dlg.Filter = strFilter
+    Return dlg.ShowDialog() = DialogResult.OK
+  End Function
 
   ''' <summary>
   ''' Writes one line in Shift_JIS to mstrCSV_Write_File_Name, a new file when blnAppend is False.
