@@ -85,6 +85,9 @@ Public Class clsKmf
     "prank", "", "yukodate"}
   ' Written on every insert and update: the terminal and the program.
   Private Shared ReadOnly mstrStamp() As String = {"tnmtno", "pgmid"}
+  ' The field of each column: the field's name without its type prefix.
+  Private Shared ReadOnly mfldColumn As Dictionary(Of String, FieldInfo) = GetType(KMF_Data).GetFields().ToDictionary(
+    Function(f) Regex.Replace(f.Name, "^m(str|int|lng|dec)", "").ToLower)
 
   ''' <summary>True when the company has the customer code mlngCd.</summary>
   Public Function fncKmf_Check() As Boolean
@@ -117,11 +120,10 @@ Public Class clsKmf
 
   Private Function FncKmf_Execute(ByVal strSQL As String, ByVal strCols() As String) As Boolean
     Dim cmd As New NpgsqlCommand(strSQL, mcnnMate)
-    Dim fld() As FieldInfo = GetType(KMF_Data).GetFields()
     cmd.Parameters.AddWithValue("kaisya", mudtKMF(0).mintKAISYA)
     cmd.Parameters.AddWithValue("key", mudtKMF(0).mlngCCD)
     For Each strCol As String In strCols
-      Dim objValue As Object = fld.First(Function(f) Regex.Replace(f.Name, "^m(str|int|lng|dec)", "").ToLower = strCol).GetValue(mudtKMF(0))
+      Dim objValue As Object = mfldColumn(strCol).GetValue(mudtKMF(0))
       cmd.Parameters.AddWithValue(strCol, If(objValue, DBNull.Value))
     Next
     Try
