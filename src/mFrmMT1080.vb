@@ -1063,7 +1063,7 @@ Public Class mFrmMT1080
       End If
 
       If intLineI > 2 Then
-        If strData.Length + 1 < gintMax_colam Then
+        If strData.Length < gintMax_colam Then
           MsgBox("ファイルフォーマットエラーがありました" & vbCrLf & vbCrLf & _
                                     "行番号 : " & Format(intLineI, "#0") & vbCrLf & _
                                     "カラムが : " & Format(strData.Length, "#0") & " カラムしかありません。")

@@ -100,8 +100,12 @@ Public Class ImportTests
     Call_(frm, "subXml_to_項目Data")
     Answer(FileName(CsvFile(Row(200, 9200, "a"), "1,2,3")))
     Press(frm, Keys.F11)
+    Dim oneShort = Row(201, 9201, "b")
+    Answer(FileName(CsvFile(Row(200, 9200, "a"), oneShort.Remove(oneShort.LastIndexOf(",")))))
+    Press(frm, Keys.F11)
     Assert.Equal("ファイルの種別が違います。", Messages(0))
     Assert.EndsWith("カラムが : 3 カラムしかありません。", Messages(1))
+    Assert.EndsWith("カラムが : 54 カラムしかありません。", Messages(2))
     Assert.False(Keys_(frm)(10))
     frm.Close()
   End Sub
