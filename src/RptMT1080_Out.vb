@@ -170,12 +170,17 @@ Public Class RptMT1080_Out
     End Sub
     Private Sub Detail_Format(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Detail.Format
 
+        ' Hidden rows (no error) take no bookmark and no turn in the shading.
+        If Detail.Visible = False Then
+            Exit Sub
+        End If
+
         '内容帳票＿ヘッダー文字列集計表に反映
         Detail.AddBookmark("(顧客 : " + lblCD.Text + ")" + lblNM.Text)
 
         '-------- 1行おきに色付け --------
         Dim mColor As Color
-        ' i is reset to 0 in DataInitialize, so the first row formatted is shaded Gainsboro. Odd
+        ' i is reset to 0 in DataInitialize, so the first row shown is shaded Gainsboro. Odd
         ' rows get the default Color value.
         If i Mod 2 = 0 Then
             Detail.BackColor = Color.Gainsboro

@@ -201,7 +201,11 @@ Public Class mFrmMT1080
     Next
 
     ' The layout must load before the header panel is filled, because gHeaderTitle comes from it.
+    ' A layout that cannot be read has closed the form already.
     Call subXml_画面定義_Read()
+    If IsDisposed Then
+      Exit Sub
+    End If
 
     CntHP.mcntHP_Init()
     CntFP.mcntFP_Init()
@@ -1125,65 +1129,68 @@ Public Class mFrmMT1080
     CntFP.mcntFPintPbar(1) = 0
     CntFP.cntsubFP_Disp(6)
 
-    Do While (sr.Peek() <> -1)
-      strDATA = sr.ReadLine()
+    Try
+      Do While (sr.Peek() <> -1)
+        strDATA = sr.ReadLine()
 
-      strDataS = Split(strDATA, ",")
+        strDataS = Split(strDATA, ",")
 
 
-      intLine = intLine + 1
-      ' These are the same skip rules as FncCSV_File_Cheak, and skipped lines do not advance
-      ' intLine_Crite, so data row n always lands in slot n. The two routines must stay in step,
-      ' because the run loop takes its row count from lblRead_Co, which the check filled.
-      If intLine = 1 Then
-        If gint1LineFlag > 0 Or gint2LineFlag > 0 Then
-          'チェックしない
-        Else
+        intLine = intLine + 1
+        ' These are the same skip rules as FncCSV_File_Cheak, and skipped lines do not advance
+        ' intLine_Crite, so data row n always lands in slot n. The two routines must stay in step,
+        ' because the run loop takes its row count from lblRead_Co, which the check filled.
+        If intLine = 1 Then
+          If gint1LineFlag > 0 Or gint2LineFlag > 0 Then
+            'チェックしない
+          Else
+            intLine_Crite = intLine_Crite + 1
+
+            ' Validation errors are stored on the row itself. Only a False return from the row
+            ' routine stops the whole read.
+            If FncCSV_Data_処理(strDATA, intLine_Crite) = False Then
+              blnOK = False
+              Exit Do
+            End If
+
+          End If
+        End If
+
+        If intLine = 2 Then
+          If gint1LineFlag > 0 And gint2LineFlag > 0 Then
+            'チェックしない
+          Else
+            intLine_Crite = intLine_Crite + 1
+            If FncCSV_Data_処理(strDATA, intLine_Crite) = False Then
+              blnOK = False
+              Exit Do
+            End If
+          End If
+        End If
+
+        If intLine > 2 Then
           intLine_Crite = intLine_Crite + 1
-
-          ' Validation errors are stored on the row itself. Only a False return from the row
-          ' routine stops the whole read.
           If FncCSV_Data_処理(strDATA, intLine_Crite) = False Then
             blnOK = False
             Exit Do
           End If
-
         End If
-      End If
 
-      If intLine = 2 Then
-        If gint1LineFlag > 0 And gint2LineFlag > 0 Then
-          'チェックしない
-        Else
-          intLine_Crite = intLine_Crite + 1
-          If FncCSV_Data_処理(strDATA, intLine_Crite) = False Then
-            blnOK = False
-            Exit Do
-          End If
+        ' The counts are repainted every 100 lines only, so the loop does not redraw on every row.
+        If intLine Mod 100 = 0 Then
+          lblOK_Co.Text = Format(gintOK_Co, "#,##0")
+          lblNG_Co.Text = Format(gintNG_Co, "#,##0")
+
+          lblOK_Co.Refresh()
+          lblNG_Co.Refresh()
         End If
-      End If
+        CntFP.mcntFPintPbar(1) = intLine_Crite
+        CntFP.cntsubFP_Disp(6)
 
-      If intLine > 2 Then
-        intLine_Crite = intLine_Crite + 1
-        If FncCSV_Data_処理(strDATA, intLine_Crite) = False Then
-          blnOK = False
-          Exit Do
-        End If
-      End If
-
-      ' The counts are repainted every 100 lines only, so the loop does not redraw on every row.
-      If intLine Mod 100 = 0 Then
-        lblOK_Co.Text = Format(gintOK_Co, "#,##0")
-        lblNG_Co.Text = Format(gintNG_Co, "#,##0")
-
-        lblOK_Co.Refresh()
-        lblNG_Co.Refresh()
-      End If
-      CntFP.mcntFPintPbar(1) = intLine_Crite
-      CntFP.cntsubFP_Disp(6)
-
-    Loop
-    sr.Close()
+      Loop
+    Finally
+      sr.Close()
+    End Try
 
 
     Return blnOK
@@ -2696,19 +2703,21 @@ Public Class mFrmMT1080
     lblWrite_Co.Text = ""
     lblTouroku_Co.Text = ""
 
-    ' This is the start state: exit, cancel, search (F11) and the staff and settings keys are on,
-    ' and read, execute and the error outputs are off.
+    ' This is the start state: exit, cancel, search (F11), the layout keys and the staff and
+    ' settings keys are on, and read, execute and the error outputs are off.
     Fkey(1) = True
     Fkey(3) = True
     Fkey(5) = False
     Fkey(6) = False
     Fkey(7) = False
     Fkey(8) = False
+    Fkey(9) = True
     Fkey(10) = False
     Fkey(11) = True
     Fkey(12) = False
     Fkey(13) = True
     Fkey(17) = True
+    Fkey(21) = True
 
 
     Call subFkey_Function()
