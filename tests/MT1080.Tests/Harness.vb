@@ -24,10 +24,10 @@ Public Module Harness
   Private ReadOnly Seen As New HashSet(Of Form)
   Private WithEvents Ticker As Timer
 
-  Public Function Scalar(ByVal sql As String) As Object
+  Public Function Scalar(ByVal sql As String, ByVal ParamArray values() As Object) As Object
     Using cnn As New NpgsqlConnection(Connection)
       cnn.Open()
-      Return New NpgsqlCommand(sql, cnn).ExecuteScalar()
+      Return clsCommDB.pfcCommand(cnn, sql, values).ExecuteScalar()
     End Using
   End Function
 

@@ -13,7 +13,7 @@ Public Class OutputTests
   End Sub
 
   Private Function Msg(ByVal no As Integer) As String
-    Return Scalar("SELECT msg FROM msg WHERE no = " & no)
+    Return Scalar("SELECT msg FROM msg WHERE no = @p1", no)
   End Function
 
   <Fact>
